@@ -1,0 +1,12 @@
+Namespace BRAREREL.UI
+Partial Class CNewsView
+    Inherits System.Windows.Forms.Control
+
+    Private WithEvents m_sb As VScrollBar
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        m_news = Nothing
+    End Sub
+
+End Class
+End Namespace
