@@ -47,6 +47,19 @@ Public Class frmMain
     ''' Runs on its own thread with its own message loop, started from frmMain_Load. Any exception
     ''' ends the thread quietly instead of reaching Main.
     ''' </summary>
+    ''' <summary>
+    ''' Closes the splash on its own thread, through Invoke, and lets this form paint again.
+    ''' </summary>
+    Private Shared Sub CloseSplash()
+        Try
+            If Not mSplash Is Nothing Then
+                mSplash.Invoke(New EventHandler(AddressOf mSplash.CloseMe))
+            End If
+        Catch e As Exception
+        Finally
+            mSplash = Nothing
+        End Try
+    End Sub
     Private Shared Sub StartSplash()
         Try
             mSplash = New frmSplash(True)
@@ -71,6 +84,12 @@ Public Class frmMain
         MenuEditAbout.Text = IIf(mReg.IsRegistered, "About...", "Register...")
 
         ViewStockList()
+
+        ' The Start/Stop button follows the download, on this form's thread like the views.
+        AddHandler gStocks.DownloadStarted, Sub() Me.Invoke(New EventHandler(AddressOf Started))
+        AddHandler gStocks.DownloadStopped, Sub() Me.Invoke(New EventHandler(AddressOf Stopped))
+        AddHandler gStocks.OnStartQuery, Sub() Me.Invoke(New EventHandler(AddressOf StartQuerying))
+        AddHandler gStocks.OnEndQuery, Sub() Me.Invoke(New EventHandler(AddressOf EndQuerying))
     End Sub
 
     ''' <summary>
@@ -618,7 +637,7 @@ Public Class frmMain
         Dim path As String
         Try
             ' help.htm is expected in the executable's directory.
-            path = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+            path = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
             path = "file://" & System.IO.Path.Combine(path, "help.htm")
             OpenUrl(path)
         Catch ex As Exception

@@ -17,7 +17,7 @@ Module mGlobals
             gStocks = New BRAREREL.Stock.CStocks()
             gPortfolios = New Collection()
 
-            Dim str As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase)
+            Dim str As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
             ' The file sits in the same folder as the running assembly.
             fs = New FileStream(str & "\stocks.stw", FileMode.Open)
 
@@ -56,7 +56,7 @@ Module mGlobals
         Dim bw As BinaryWriter
         Dim fs As FileStream
         Try
-            Dim str As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase)
+            Dim str As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
             ' FileMode.Create empties any existing file before writing.
             fs = New FileStream(str & "\stocks.stw", FileMode.Create)
 

@@ -3,6 +3,7 @@ Module mProcess
 #Region "ShellExecute"
 
     ' The structure passed to ShellExecuteEx
+    <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential)> _
     Public Class CSHELLEXECUTEEX
         Public cbSize As UInt32 ' should set to structure size in bytes
         Public fMask As UInt32 ' combination of SEE_ flags

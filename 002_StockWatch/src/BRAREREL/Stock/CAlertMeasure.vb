@@ -1,4 +1,9 @@
 Namespace BRAREREL.Stock
+Public Enum Measure
+    Points
+    Percents
+End Enum
+
 ''' <summary>
 ''' The measure name printed and parsed by this class is only "Percents" or "Points".
 ''' </summary>

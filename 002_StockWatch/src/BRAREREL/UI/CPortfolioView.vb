@@ -200,6 +200,7 @@ Public Class CPortfolioView
         If Me.m_cbPortfolio.Items.Count = 0 Then LoadDefaultPortfolio()
         ' UpdatePortfolioView runs through Invoke, on the control's thread, like every other
         ' refresh in this class.
+        Me.CreateHandle()
         Me.Invoke(New EventHandler(AddressOf UpdatePortfolioView))
     End Sub
 

@@ -29,6 +29,7 @@ Namespace BRAREREL.UI
             ' Invoke runs UpdateAlerts on the thread that owns the control, so DataUpdated can be
             ' raised from any thread.
             AddHandler gStocks.DataUpdated, AddressOf Data_Updated
+            Me.CreateHandle()
             Me.Invoke(New System.EventHandler(AddressOf UpdateAlerts))
         End Sub
 
