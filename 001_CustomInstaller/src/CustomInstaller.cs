@@ -65,11 +65,11 @@ namespace CustomInstaller
             {
                 if (arg == null)
                 {
-                    Process.Start(string.Format("\"{0}\"", appPath));
+                    Process.Start(string.Format("{0}", appPath));
                 }
                 else
                 {
-                    Process.Start(string.Format("\"{0}\"", appPath), string.Format("\"{0}\"", arg));
+                    Process.Start(string.Format("{0}", appPath), string.Format("\"{0}\"", arg));
                 }
             }
             else

@@ -194,13 +194,14 @@ Public Class CPortfolioView
             .Redraw = True
         End With
         Me.Controls.Add(Me.fgStocks)
+        ' The refreshes below go through Invoke, which needs the window handle.
+        Me.CreateHandle()
 
         LoadPortfolios()
         ' The sample portfolio is created only when loading left the list empty.
         If Me.m_cbPortfolio.Items.Count = 0 Then LoadDefaultPortfolio()
         ' UpdatePortfolioView runs through Invoke, on the control's thread, like every other
         ' refresh in this class.
-        Me.CreateHandle()
         Me.Invoke(New EventHandler(AddressOf UpdatePortfolioView))
     End Sub
 
