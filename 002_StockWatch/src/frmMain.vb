@@ -83,6 +83,8 @@ Public Class frmMain
         ' until registration succeeds.
         MenuEditAbout.Text = IIf(mReg.IsRegistered, "About...", "Register...")
 
+        ' The views made below take their windows from this form's, also those made hidden.
+        Me.CreateHandle()
         ViewStockList()
 
         ' The Start/Stop button follows the download, on this form's thread like the views.
@@ -548,6 +550,17 @@ Public Class frmMain
         m_PortfolioView.AddPortfolio()
         If Not m_PortfolioView.Visible Then
             ViewStockList()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' On the device the toolbar sat below the client area; here it is inside it, so each view
+    ''' fills the space the toolbar leaves instead of lying under it.
+    ''' </summary>
+    Private Sub frmMain_ControlAdded(ByVal sender As Object, ByVal e As ControlEventArgs) Handles MyBase.ControlAdded
+        If Not e.Control Is tBar Then
+            e.Control.Dock = DockStyle.Fill
+            e.Control.BringToFront()
         End If
     End Sub
 

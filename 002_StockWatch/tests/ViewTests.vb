@@ -19,9 +19,7 @@ Public Class ViewTests
         frmMain.mReg = New cReg
         frmMain.mReg.IsAccessGranted()
         InitStocksAndPortfolios()
-        StartProgram = New frmMain
-        ' The views that the form makes later take a window handle from it, as when it is shown.
-        Dim handle As IntPtr = StartProgram.Handle
+        Return New frmMain
     End Function
 
     Private Shared Function PortfolioView(ByVal f As Control) As CPortfolioView

@@ -77,6 +77,7 @@ Public Class CPortfolioView
             .ForeColor = Me.ForeColor
             .Font = textFont
             .Size = New System.Drawing.Size(Me.Width \ 2 - 4, 12)
+            .AutoSize = True
             .Location = New Point(3, Me.Height - 14)
         End With
         Me.Controls.Add(Me.m_lblCurrentCost)
@@ -87,6 +88,7 @@ Public Class CPortfolioView
             .ForeColor = Me.ForeColor
             .Font = textFont
             .Size = New System.Drawing.Size(Me.Width \ 2 - 4, 12)
+            .AutoSize = True
             .Location = New Point(3, Me.m_lblCurrentCost.Top - .Height - 2)
         End With
         Me.Controls.Add(Me.m_lblBaseCost)
@@ -97,6 +99,7 @@ Public Class CPortfolioView
             .ForeColor = Me.ForeColor
             .Font = textFont
             .Size = New System.Drawing.Size(Me.Width \ 2 - 4, 12)
+            .AutoSize = True
             .Location = New Point(Me.Width \ 2 + 3, Me.m_lblBaseCost.Top)
         End With
         Me.Controls.Add(Me.m_lblGain)
@@ -107,6 +110,7 @@ Public Class CPortfolioView
             .ForeColor = Me.ForeColor
             .Font = textFont
             .Size = New System.Drawing.Size(Me.Width \ 2 - 4, 12)
+            .AutoSize = True
             .Location = New Point(Me.Width \ 2 + 3, Me.m_lblCurrentCost.Top)
         End With
         Me.Controls.Add(Me.m_lblGainPercent)
