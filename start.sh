@@ -9,7 +9,7 @@ port=${QUOTESERVER_PORT:-8642}
 mono stubs/QuoteServer/bin/Debug/net48/QuoteServer.exe "$port" &
 server=$!
 trap 'kill $server 2>/dev/null' EXIT
-export MONO_IOMAP=all http_proxy=http://127.0.0.1:$port LANG=${LANG:-en_US.UTF-8}
+export MONO_IOMAP=all http_proxy=http://127.0.0.1:$port
 if [ -n "${DISPLAY:-}" ]; then
     mono "$exe"
 else
