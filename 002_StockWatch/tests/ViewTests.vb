@@ -164,21 +164,91 @@ Public Class ViewTests
         f.Close()
     End Sub
 
-    <Fact>
-    Public Sub BuyStockChecksItsDataAndSellStockRemovesTheStock()
-        Dim f As New frmAddTicker
-        f.txtTicker.Text = "IBM"
-        Assert.False(CBool(CallPrivate(f, "TickerDataValid")))
-        f.txtBasePrice.Text = "12.5"
-        Assert.True(CBool(CallPrivate(f, "TickerDataValid")))
-        f.Dispose()
+    Private Shared Sub Press(ByVal f As frmMain, ByVal button As ToolBarButton)
+        If button.Style = ToolBarButtonStyle.ToggleButton Then button.Pushed = Not button.Pushed
+        CallPrivate(f.tBar, "OnButtonClick", New ToolBarButtonClickEventArgs(button))
+    End Sub
 
-        Dim main As frmMain = StartProgram()
-        Dim p As CPortfolio = PortfolioView(main).CurrentPortfolio
-        p.DelStock(1)
+    <Fact>
+    Public Sub StartAsksForTheIntervalAndTheButtonFollowsTheDownload()
+        Dim f As frmMain = StartProgram()
+        Dialogs.Answer("0")
+        Press(f, f.Start)
+        Assert.False(f.Start.Pushed)
+        Dialogs.Answer("soon")
+        Press(f, f.Start)
+        Assert.False(gStocks.Downloading)
+
+        f.Start.Pushed = False
+        Dialogs.Answer("5")
+        Press(f, f.Start)
+        Assert.True(gStocks.Downloading)
+        Assert.False(gStocks.DemoMode)
+        Assert.Equal("5", New CSettings().GetValue("Interval", 10))
+        CallPrivate(gStocks, "TimerDownload")
+        Assert.True(f.Start.Enabled)
+        gStocks.StopDownloadTimer()
+        Assert.False(f.Start.Pushed)
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub AnExpiredTrialUpdatesInDemoModeAndRegisterRefusesTheKey()
+        Call New CSettings().SetValue("FirstStart", Date.Today.AddDays(-31).ToString("yyyy-MM-dd"))
+        Dim f As frmMain = StartProgram()
+        Dialogs.Answer("5", "")
+        Press(f, f.Start)
+        Assert.Contains("trial period has expired", Dialogs.Seen.Last())
+        Assert.True(gStocks.DemoMode)
+        Assert.True(f.MenuEditDemo.Checked)
+        gStocks.StopDownloadTimer()
+
+        Dialogs.Answer("|Register", "ABCD-1234|Register", "")
+        f.MenuEditAbout.PerformClick()
+        Assert.Equal("Sorry, the registration information is not valid", Dialogs.Seen.Last())
+        Assert.Equal("Register...", f.MenuEditAbout.Text)
+        File.Delete(Path.Combine(StockTests.ProgramFolder, "settings.txt"))
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub BuyStockChecksItsDataAndSellStockRemovesTheSelectedOne()
+        Dim t As New frmAddTicker
+        t.txtTicker.Text = "IBM"
+        Assert.False(CBool(CallPrivate(t, "TickerDataValid")))
+        t.txtBasePrice.Text = "12.5"
+        Assert.True(CBool(CallPrivate(t, "TickerDataValid")))
+        t.Dispose()
+
+        Dim f As frmMain = StartProgram()
+        Dim p As CPortfolio = PortfolioView(f).CurrentPortfolio
+        Grid(PortfolioView(f)).Row = 1
+        Dialogs.Answer("|Yes")
+        f.MenuEditDelete.PerformClick()
         Assert.Equal(15, p.Stocks.Count)
         Assert.False(gStocks.Exists("MSFT"))
-        Assert.Equal(16, Grid(PortfolioView(main)).Rows.Count)
-        main.Dispose()
+        Assert.Equal(16, Grid(PortfolioView(f)).Rows.Count)
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub PortfoliosAreCreatedRenamedAndDeleted()
+        Dim f As frmMain = StartProgram()
+        Dim view As CPortfolioView = PortfolioView(f)
+        Dialogs.Answer("Tech")
+        f.MenuEditNewPortfolio.PerformClick()
+        Assert.Equal("Tech", view.CurrentPortfolio.PortfolioName)
+        Dialogs.Answer("")
+        f.MenuEditDelete.PerformClick()
+        Assert.Equal("Please, select stock you want to delete", Dialogs.Seen.Last())
+
+        Dialogs.Answer("Growth")
+        f.MenuEditRenamePortfolio.PerformClick()
+        Assert.Equal("Growth", view.CurrentPortfolio.PortfolioName)
+        Dialogs.Answer("|Yes")
+        f.MenuEditDeletePortfolio.PerformClick()
+        Assert.Equal(1, gPortfolios.Count)
+        Assert.Equal("Default portfolio", CType(gPortfolios(1), CPortfolio).PortfolioName)
+        f.Dispose()
     End Sub
 End Class

@@ -409,8 +409,11 @@ Public Class CPortfolioView
         ' Check input string length, exit sub if zero
         If Name.Length = 0 Then Exit Sub
 
+        ' The key in gPortfolios follows the name, since DeletePortfolio removes by the name
+        mGlobals.gPortfolios.Remove(P.ToString)
         ' Change name to current portfolio
         P.PortfolioName = Name
+        mGlobals.gPortfolios.Add(P, P.ToString)
 
         ' Reload the portfolio list so the new name is shown
         Dim Portfolios As New Microsoft.VisualBasic.Collection
