@@ -21,7 +21,6 @@ Public Class frmRegister
 #Region "Events"
 
     Private Sub frmRegister_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
-        Me.DialogResult = Windows.Forms.DialogResult.OK
         EnableInputPannel(True)
         txtName.Focus()
     End Sub

@@ -31,13 +31,13 @@ Partial Class frmSplash
         'btnClose
         '
         Me.btnClose.Location = New System.Drawing.Point(180, 240)
-        Me.btnClose.Size = New System.Drawing.Size(56, 20)
+        Me.btnClose.Size = New System.Drawing.Size(56, 22)
         Me.btnClose.Text = "Close"
         '
         'btnRegister
         '
         Me.btnRegister.Location = New System.Drawing.Point(104, 240)
-        Me.btnRegister.Size = New System.Drawing.Size(68, 20)
+        Me.btnRegister.Size = New System.Drawing.Size(68, 22)
         Me.btnRegister.Text = "Register"
         '
         'frmSplash

@@ -35,8 +35,8 @@ Public Class frmSplash
     End Sub
 
     Private Sub frmSplash_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
-        ' Reset on every activation, so any close except Register reports Cancel.
-        Me.DialogResult = DialogResult.Cancel
+        ' Any close except Register reports Cancel, as a dialog closed by its window does. Setting
+        ' DialogResult here would close the dialog as soon as it is activated.
     End Sub
 
     Private Sub btnRegister_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRegister.Click

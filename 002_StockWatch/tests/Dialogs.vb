@@ -10,6 +10,7 @@ Friend Class Dialogs
     Private Shared m_Answers As New Queue(Of String)
     Private Shared WithEvents m_Timer As New Timer With {.Interval = 100}
     Friend Shared Seen As New List(Of String)
+    Private Shared m_Activated As Form
 
     Friend Shared Sub Answer(ByVal ParamArray answers() As String)
         For Each a As String In answers
@@ -21,6 +22,12 @@ Friend Class Dialogs
     Private Shared Sub m_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
         Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Modal)
         If f Is Nothing OrElse m_Answers.Count = 0 Then Return
+        If Not f Is m_Activated Then
+            ' A window manager activates the dialog as it comes up; the answer follows on a later tick.
+            m_Activated = f
+            f.GetType().GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {EventArgs.Empty})
+            Return
+        End If
         Dim parts() As String = m_Answers.Dequeue().Split("|"c)
         Dim message As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
         Seen.Add(If(message Is Nothing, f.Text, CStr(message.GetValue(f))))
