@@ -47,6 +47,14 @@ Public Class frmMain
     ''' Runs on its own thread with its own message loop, started from frmMain_Load. Any exception
     ''' ends the thread quietly instead of reaching Main.
     ''' </summary>
+    Private Shared Sub StartSplash()
+        Try
+            mSplash = New frmSplash(True)
+            Application.Run(mSplash)
+        Catch e As Exception
+
+        End Try
+    End Sub
     ''' <summary>
     ''' Closes the splash on its own thread, through Invoke, and lets this form paint again.
     ''' </summary>
@@ -58,14 +66,6 @@ Public Class frmMain
         Catch e As Exception
         Finally
             mSplash = Nothing
-        End Try
-    End Sub
-    Private Shared Sub StartSplash()
-        Try
-            mSplash = New frmSplash(True)
-            Application.Run(mSplash)
-        Catch e As Exception
-
         End Try
     End Sub
 
