@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 
 ''' <summary>
 ''' The rules under the jobs: alerts, saving and loading, the trial, settings and the download timer.

@@ -147,7 +147,7 @@ Public Class ViewTests
         mmm.Price = 80
         Dim f As New frmEditAlerts
         f.Show()
-        ViewTests.CallPrivate(f, "btnAdd_Click", Nothing, Nothing)
+        CallPrivate(f, "btnAdd_Click", Nothing, Nothing)
         Assert.Equal(1, mmm.Alerts.Count)
         Dim a As CAlert = mmm.Alerts(1)
         Assert.Equal("Price change is NOT greater than 5 Percents", a.GetAlert(mmm))
