@@ -72,6 +72,8 @@ Public Class ViewTests
         CallPrivate(f, "ViewNews", gStocks.Item("IBM"))
         Assert.Equal("News for IBM", f.Text)
         Assert.Equal(3, NewsCount(f))
+        Dim items As Drawing.Bitmap = CType(GetType(CNewsView).GetField("m_itemsbuf", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f.Controls.OfType(Of CNewsView)().Single()), Drawing.Bitmap)
+        Assert.NotEqual(Drawing.Color.FromArgb(240, 240, 240).ToArgb(), items.GetPixel(items.Width - 4, 3).ToArgb())
         f.Dispose()
     End Sub
 

@@ -443,7 +443,7 @@ Public Class CNewsView
             g.FillRectangle(m_itemBrush, CInt(.X), CInt(.Y), CInt(.Width - 1), CInt(.Height - 1))
             g.DrawRectangle(m_itemBorderPen, CInt(.X), CInt(.Y), CInt(.Width - 1), CInt(.Height - 1))
 
-            g.DrawImage(m_titleBackImage, New Rectangle(CInt(.X + 1), CInt(.Y + 1), CInt(.Width - 2), CInt(m_dateHeight)), New Rectangle(0, 0, m_titleBackImage.Width, m_titleBackImage.Height), GraphicsUnit.Pixel)
+            g.DrawImage(m_titleBackImage, New Rectangle(CInt(.X + 1), CInt(.Y + 1), CInt(.Width - 2), CInt(m_dateHeight)))
 
             .X += 4
             .Width -= 8

@@ -306,7 +306,7 @@ Public Class CStockView
         displayRect = New Rectangle(1, 1, Width - 2, nextY + stringSize.Height + 3)
         With New CVerticalDoubleGradientBitmap(displayRect.Height, stateColor, BackColor)
             gradientBitmap = .GetBitmap
-            g.DrawImage(gradientBitmap, displayRect, New Rectangle(0, 0, gradientBitmap.Width, gradientBitmap.Height), GraphicsUnit.Pixel)
+            g.DrawImage(gradientBitmap, displayRect)
             gradientBitmap.Dispose()
             gradientBitmap = Nothing
         End With
