@@ -30,9 +30,13 @@ Public Class ViewTests
         Return view.Controls.OfType(Of C1FlexGrid)().Single()
     End Function
 
-    Private Shared Function NewsCount(ByVal f As frmMain) As Integer
+    Private Shared Function NewsField(ByVal f As frmMain, ByVal name As String) As Object
         Dim news As CNewsView = f.Controls.OfType(Of CNewsView)().Single()
-        Return CType(GetType(CNewsView).GetField("m_news", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(news), Collection).Count
+        Return GetType(CNewsView).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(news)
+    End Function
+
+    Private Shared Function NewsCount(ByVal f As frmMain) As Integer
+        Return CType(NewsField(f, "m_news"), Collection).Count
     End Function
 
     <Fact>
@@ -72,7 +76,7 @@ Public Class ViewTests
         CallPrivate(f, "ViewNews", gStocks.Item("IBM"))
         Assert.Equal("News for IBM", f.Text)
         Assert.Equal(3, NewsCount(f))
-        Dim items As Drawing.Bitmap = CType(GetType(CNewsView).GetField("m_itemsbuf", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f.Controls.OfType(Of CNewsView)().Single()), Drawing.Bitmap)
+        Dim items As Drawing.Bitmap = CType(NewsField(f, "m_itemsbuf"), Drawing.Bitmap)
         Assert.NotEqual(Drawing.Color.FromArgb(240, 240, 240).ToArgb(), items.GetPixel(items.Width - 4, 3).ToArgb())
         f.Dispose()
     End Sub
