@@ -61,6 +61,7 @@ namespace CustomInstaller
             RegistryKey regKey = Registry.LocalMachine.OpenSubKey(@"Software\Microsoft\Windows\CurrentVersion\App Paths\CEAppMgr.exe");
 
             string appPath = regKey != null ? Microsoft.VisualBasic.CompilerServices.Conversions.ToString(regKey.GetValue("")) : null;
+            if (regKey != null) regKey.Close();
             if (appPath != null)
             {
                 if (arg == null)
