@@ -84,6 +84,7 @@ Public Class frmAddTicker
             If t.cbTickers.SelectedIndex > -1 And t.cbTickers.Items.Count > 0 Then
                 txtTicker.Text = CType(t.cbTickers.Items(t.cbTickers.SelectedIndex), String)
             End If
+            t.Dispose()
             t = Nothing
             Me.InputPanel.Enabled = True
         Catch exp As Exception

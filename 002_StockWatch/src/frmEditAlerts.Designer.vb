@@ -3,6 +3,7 @@ Partial Class frmEditAlerts
 
     'Form overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then InputPanel.Dispose()
         MyBase.Dispose(disposing)
     End Sub
     Friend WithEvents cbStocks As System.Windows.Forms.ComboBox

@@ -471,7 +471,7 @@ Public Class frmMain
                             EnableInputPannel(True)
                             ' A non-numeric entry throws FormatException, including the empty
                             ' string a cancelled prompt returns. That ends this case without
-                            ' starting the timer.
+                            ' starting the timer, and the Catch releases the button and the panel.
                             i1 = Int32.Parse(InputBox("Enter update interval in seconds:", "Update interval", i1.ToString("g")))
                             EnableInputPannel(False)
                             ' Zero or a negative entry releases the button without starting the
@@ -493,6 +493,8 @@ Public Class frmMain
                                 e.Button.Pushed = False
                             End If
                         Catch ex As System.FormatException
+                            EnableInputPannel(False)
+                            e.Button.Pushed = False
                         End Try
                     Else
                         gStocks.StopDownloadTimer()
@@ -608,6 +610,7 @@ Public Class frmMain
             gEditAlerts = True
             f = New frmEditAlerts
             f.ShowDialog()
+            f.Dispose()
             f = Nothing
         Catch ex As Exception
             MsgBox("MenuEditAlerts: " & ex.ToString)

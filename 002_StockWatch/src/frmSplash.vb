@@ -58,6 +58,8 @@ Public Class frmSplash
             Dim r As RectangleF = New RectangleF(10, 2 * (Me.ClientRectangle.Height \ 5), Me.ClientRectangle.Width - 20, e.Graphics.MeasureString(s, mFont).Height)
 
             e.Graphics.DrawString(s, mFont, mBrush, r)
+            mFont.Dispose()
+            mBrush.Dispose()
 
             mFont = New Font("Tahoma", 10, System.Drawing.FontStyle.Bold)
             mBrush = New SolidBrush(Drawing.Color.Black)
@@ -65,6 +67,8 @@ Public Class frmSplash
             s = IIf(frmMain.mReg.IsRegistered(), "Registered to: " & frmMain.mReg.RegisteredName, "Trial: " & CType(frmMain.mReg.RestDays, String) & " day(s)")
             r = New RectangleF(r.X, r.Y + r.Height + 5, r.Width, e.Graphics.MeasureString(s, mFont).Height)
             e.Graphics.DrawString(s, mFont, mBrush, r)
+            mFont.Dispose()
+            mBrush.Dispose()
 
             mFont = New Font("Tahoma", 8, System.Drawing.FontStyle.Regular)
             mBrush = New SolidBrush(Drawing.Color.SaddleBrown)
@@ -75,6 +79,8 @@ Public Class frmSplash
             ' The feature list fills the remaining height, starting 5 px below the status line.
             r = New RectangleF(r.X, r.Y + r.Height + 5, r.Width, Me.ClientRectangle.Height - r.Y - r.Height)
             e.Graphics.DrawString(s, mFont, mBrush, r)
+            mFont.Dispose()
+            mBrush.Dispose()
         Catch ex As Exception
 
         End Try

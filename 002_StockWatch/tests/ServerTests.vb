@@ -6,6 +6,7 @@ Public Class ServerTests
     <Fact>
     Public Sub GetDataFillsEachStocksQuoteFromTheQuoteServer()
         gStocks = New CStocks
+        gStocks.GetData()
         Dim msft As CStock = gStocks.Add("MSFT")
         Dim ibm As CStock = gStocks.Add("IBM")
         gStocks.GetData()

@@ -66,6 +66,9 @@ Public Class ViewTests
         Dim captions As String() = view.Controls.OfType(Of Label)().Select(Function(l) l.Text).ToArray()
         Assert.Contains("Base cost: " & p.BaseCost.ToString("c"), captions)
         Assert.Contains("Current: " & p.CurrentPrice.ToString("c"), captions)
+        Dim free As New CPortfolio
+        free.AddStock("MSFT", 0, 1)
+        Assert.Equal(0.0, free.GainPercent())
         f.Dispose()
     End Sub
 
@@ -78,7 +81,9 @@ Public Class ViewTests
         Assert.Equal(3, NewsCount(f))
         Dim items As Drawing.Bitmap = CType(NewsField(f, "m_itemsbuf"), Drawing.Bitmap)
         Assert.NotEqual(Drawing.Color.FromArgb(240, 240, 240).ToArgb(), items.GetPixel(items.Width - 4, 3).ToArgb())
+        Dim news As CNewsView = f.Controls.OfType(Of CNewsView)().Single()
         f.Dispose()
+        Assert.True(news.IsDisposed)
     End Sub
 
     <Fact>
@@ -107,6 +112,7 @@ Public Class ViewTests
         CallPrivate(chart, "OnClick", EventArgs.Empty)
         Assert.Equal(top, chart.Top)
         f.Dispose()
+        Assert.True(details.IsDisposed)
     End Sub
 
     <Fact>
@@ -144,6 +150,8 @@ Public Class ViewTests
         Assert.Contains("GE: Price is lower than 5 Points", note.Controls(0).Text)
         note.Close()
         view.Dispose()
+        gStocks.DemoMode = True
+        CallPrivate(gStocks, "TimerDownload")
     End Sub
 
     <Fact>
@@ -184,8 +192,9 @@ Public Class ViewTests
         Dialogs.Answer("soon")
         Press(f, f.Start)
         Assert.False(gStocks.Downloading)
+        Assert.False(f.Start.Pushed)
+        Assert.False(f.InputPanel.Enabled)
 
-        f.Start.Pushed = False
         Dialogs.Answer("5")
         Press(f, f.Start)
         Assert.True(gStocks.Downloading)
@@ -244,6 +253,15 @@ Public Class ViewTests
         Dialogs.Answer("Tech")
         f.MenuEditNewPortfolio.PerformClick()
         Assert.Equal("Tech", view.CurrentPortfolio.PortfolioName)
+        Dialogs.Answer("tech")
+        f.MenuEditNewPortfolio.PerformClick()
+        Assert.Equal(2, gPortfolios.Count)
+        Assert.Equal("Tech", view.CurrentPortfolio.PortfolioName)
+        view.CurrentPortfolio.AddStock("IBM", 89.25, 4)
+        view.CurrentPortfolio.AddStock("GE", 35.75, 10)
+        view.CurrentPortfolio.DelStock("GE")
+        Assert.Equal(2, Grid(view).Rows.Count)
+        view.CurrentPortfolio.DelStock("IBM")
         Dialogs.Answer("")
         f.MenuEditDelete.PerformClick()
         Assert.Equal("Please, select stock you want to delete", Dialogs.Seen.Last())
@@ -251,10 +269,49 @@ Public Class ViewTests
         Dialogs.Answer("Growth")
         f.MenuEditRenamePortfolio.PerformClick()
         Assert.Equal("Growth", view.CurrentPortfolio.PortfolioName)
+        Dialogs.Answer("Default portfolio")
+        f.MenuEditRenamePortfolio.PerformClick()
+        Assert.Equal("Growth", view.CurrentPortfolio.PortfolioName)
+        Assert.Same(view.CurrentPortfolio, gPortfolios("Growth"))
         Dialogs.Answer("|Yes")
         f.MenuEditDeletePortfolio.PerformClick()
         Assert.Equal(1, gPortfolios.Count)
         Assert.Equal("Default portfolio", CType(gPortfolios(1), CPortfolio).PortfolioName)
         f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub NewsPaintsAShortListFromTheTopAndATapPicksTheItemPaintedThere()
+        Dim news As New CNewsView With {.Size = New Drawing.Size(200, 400)}
+        For Each title As String In Split("One|Two|Three", "|")
+            news.AddNews("Mon, 01 Oct 2001", title, "http://localhost/" & title, "")
+        Next
+        news.RefreshContent()
+        Dim shot As New Drawing.Bitmap(200, 400)
+        Dim g As Drawing.Graphics = Drawing.Graphics.FromImage(shot)
+        CallPrivate(news, "OnPaint", New PaintEventArgs(g, news.ClientRectangle))
+        Assert.NotEqual(news.BackColor.ToArgb(), shot.GetPixel(100, 4).ToArgb())
+
+        news.Height = 60
+        Dim bar As VScrollBar = news.Controls.OfType(Of VScrollBar)().Single()
+        bar.Value = bar.Maximum
+        CallPrivate(news, "OnPaint", New PaintEventArgs(g, news.ClientRectangle))
+        Dim clicked As CNewsItem = Nothing
+        AddHandler news.OnNewsItemClicked, Sub(item) clicked = item
+        CallPrivate(news, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 100, 50, 0))
+        CallPrivate(news, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 100, 50, 0))
+        CallPrivate(news, "OnClick", EventArgs.Empty)
+        Assert.Equal("Three", clicked?.Title)
+        g.Dispose()
+        news.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub DoubleGradientMovesFromTheBorderTowardTheCenterAndNoFurther()
+        Dim b As Drawing.Bitmap = New CVerticalDoubleGradientBitmap(10, Drawing.Color.Black, Drawing.Color.FromArgb(100, 100, 100)).GetBitmap
+        For y As Integer = 1 To 4
+            Assert.True(b.GetPixel(0, y).R > b.GetPixel(0, y - 1).R)
+            Assert.Equal(b.GetPixel(0, y), b.GetPixel(0, 9 - y))
+        Next
     End Sub
 End Class

@@ -248,7 +248,7 @@ Public Class CAlert
             st.Write(m_Value)
             st.Write(m_PercentValue)
         Catch ex As Exception
-
+            Throw
         Finally
             st = Nothing
         End Try

@@ -232,8 +232,8 @@ Partial Public Class CStocks
                     Else
                         .Price = Str.Data(99) + .Net
                     End If
-                    .Bid = .Price + Math.Abs(.Net / 2)
-                    .Ask = .Price - Math.Abs(.Net / 2)
+                    .Bid = .Price - Math.Abs(.Net / 2)
+                    .Ask = .Price + Math.Abs(.Net / 2)
                     'algo to get hi/low
 
                     P = .Data(0)
@@ -259,7 +259,7 @@ Partial Public Class CStocks
 
                     'get first valid price
                     P = .Data(0)
-                    For i = 1 To 99
+                    For i = 0 To 99
                         If .Data(i) > 0 Then
                             P = .Data(i)
                             Exit For
@@ -283,8 +283,7 @@ Partial Public Class CStocks
         RaiseEvent OnEndQuery()
     End Sub
     ''' <summary>
-    ''' Joins all symbols with "+", e.g. "MSFT+IBM". At least one stock is required, because
-    ''' Substring(1) throws on an empty string.
+    ''' Joins all symbols with "+", e.g. "MSFT+IBM". With no stocks the list is empty.
     ''' </summary>
     Private Sub PrepareURL()
         Dim Aux As String
@@ -293,7 +292,7 @@ Partial Public Class CStocks
         For Each Ds In mCol
             Aux &= "+" & Ds.Symbol
         Next
-        m_URL = "http://finance.yahoo.com/d/quotes.csv?f=sl1d1t1c1ohgvba&e=.csv&s=" & Aux.Substring(1)
+        m_URL = "http://finance.yahoo.com/d/quotes.csv?f=sl1d1t1c1ohgvba&e=.csv&s=" & Mid(Aux, 2)
     End Sub
     ''' <summary>
     ''' The interval is in seconds. A running download is stopped before the new thread starts.
@@ -395,6 +394,7 @@ Partial Public Class CStocks
                 St.Store(s)
             Next
         Catch ex As Exception
+            Throw
         Finally
             Bin.Flush()
             Bin = Nothing
@@ -610,6 +610,7 @@ Public Class CStock
                 a.Store(s)
             Next
         Catch ex As Exception
+            Throw
         Finally
             If Not Bin Is Nothing Then
                 Bin.Flush()

@@ -97,8 +97,8 @@ Namespace BRAREREL.Stock
 
 #Region "IStorable"
         ''' <summary>
-        ''' Layout: name string, Int32 count, then that many item records. Any failure is swallowed,
-        ''' and whatever was read before it stays in place.
+        ''' Layout: name string, Int32 count, then that many item records. A failure is passed on
+        ''' to the caller.
         ''' </summary>
         Public Sub Load(ByVal s As System.IO.Stream) Implements IStorable.Load
             Dim br As BinaryReader
@@ -122,6 +122,7 @@ Namespace BRAREREL.Stock
                     RaiseEvent OnStockListChanged()
                 End With
             Catch ex As Exception
+                Throw
             Finally
                 br = Nothing
             End Try
@@ -144,6 +145,7 @@ Namespace BRAREREL.Stock
                     Next
                 End With
             Catch ex As Exception
+                Throw
             Finally
                 bw.Flush()
                 bw = Nothing
@@ -183,12 +185,12 @@ Namespace BRAREREL.Stock
 
         ''' <summary>
         ''' E.g. cost 655 and current value 720.5 give 65.5 / 655 * 100 = 10. Returns 0 when the
-        ''' current value is zero or less.
+        ''' current value or the cost is zero or less.
         ''' </summary>
         Public Function GainPercent() As Double
             Dim currentcost As Double = Me.CurrentPrice
             Dim cost As Double = Me.BaseCost
-            If (currentcost > 0) Then
+            If (currentcost > 0 AndAlso cost > 0) Then
                 Return (currentcost - cost) / cost * 100
             Else
                 Return 0
@@ -247,8 +249,8 @@ Namespace BRAREREL.Stock
 
 #Region "IStorable"
         ''' <summary>
-        ''' Record layout: Int64 quantity, Double price, symbol string. Failures are swallowed and
-        ''' leave the fields read so far.
+        ''' Record layout: Int64 quantity, Double price, symbol string. A failure is passed on to
+        ''' the portfolio that reads the item.
         ''' </summary>
         Public Sub Load(ByVal s As System.IO.Stream) Implements IStorable.Load
             Dim br As BinaryReader
@@ -260,6 +262,7 @@ Namespace BRAREREL.Stock
                     Me.m_Stock = gStocks.Add(.ReadString)
                 End With
             Catch ex As Exception
+                Throw
             Finally
                 br = Nothing
             End Try
@@ -277,6 +280,7 @@ Namespace BRAREREL.Stock
                     .Write(Me.m_Stock.Symbol)
                 End With
             Catch ex As Exception
+                Throw
             Finally
                 bw = Nothing
             End Try

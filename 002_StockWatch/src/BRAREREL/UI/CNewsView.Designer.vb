@@ -6,6 +6,7 @@ Partial Class CNewsView
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         m_news = Nothing
+        MyBase.Dispose(disposing)
     End Sub
 
 End Class

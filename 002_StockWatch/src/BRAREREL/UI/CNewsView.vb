@@ -68,6 +68,10 @@ Public Class CNewsView
     Private m_descriptionHeights() As Integer
 
     Private m_selectedItem As Integer
+    ''' <summary>
+    ''' The content row that OnPaint last drew at the top; hit testing adds it to a press.
+    ''' </summary>
+    Private m_itemsTop As Integer
 
     Public Property ItemDateFont() As Font
         Get
@@ -542,6 +546,7 @@ Public Class CNewsView
             itemStart += m_delimiterSpace
         Next
         DrawNewsItem(m_selectedItem, gr, itemStart)
+        gr.Dispose()
 
         m_titleBackImage.Dispose()
         m_titleBackImage = Nothing
@@ -568,13 +573,17 @@ Public Class CNewsView
 
         oBufCanvas = System.Drawing.Graphics.FromImage(CType(m_buf, System.Drawing.Image))
         oBufCanvas.Clear(Me.BackColor)
-        oBufCanvas.DrawRectangle(New Pen(m_borderColor), 0, 0, Me.Width - 1, Me.Height - 1)
+        Using borderPen As New Pen(m_borderColor)
+            oBufCanvas.DrawRectangle(borderPen, 0, 0, Me.Width - 1, Me.Height - 1)
+        End Using
 
         If Not m_itemsbuf Is Nothing Then
             Dim iStart As Integer
             ' Uses the scroll value unless fewer rows than the visible area would remain; then
             ' shows the last rows. Content 1000, visible 300, value 800 gives a start of 700.
-            iStart = CInt(IIf(m_itemsbuf.Height - m_sb.Value > Me.Height - 4, m_sb.Value, m_itemsbuf.Height - Me.Height + 4))
+            ' Content shorter than the visible area starts at 0.
+            iStart = Math.Max(0, CInt(IIf(m_itemsbuf.Height - m_sb.Value > Me.Height - 4, m_sb.Value, m_itemsbuf.Height - Me.Height + 4)))
+            m_itemsTop = iStart
             oBufCanvas.DrawImage(m_itemsbuf, 2, 2, New Rectangle(0, iStart, Me.Width - 5 - m_sb.Width, Me.Height - 4), GraphicsUnit.Pixel)
         End If
 
@@ -599,9 +608,9 @@ Public Class CNewsView
         MyBase.OnMouseDown(e)
 
         ' Only presses inside the 2 px border and left of the scroll bar count. Y becomes a
-        ' content coordinate by adding the scroll value.
+        ' content coordinate by taking off the border and adding the row painted at the top.
         If e.X > 2 And e.X < m_sb.Left - 2 And e.Y > 2 And e.Y < Me.Height - 2 Then
-            m_selectedItem = GetSelectedItem(e.Y + m_sb.Value)
+            m_selectedItem = GetSelectedItem(e.Y - 2 + m_itemsTop)
             If m_selectedItem > -1 Then
                 ' Capture sends the mouse-up here even when it is released outside, so the item is
                 ' always redrawn in normal colors.

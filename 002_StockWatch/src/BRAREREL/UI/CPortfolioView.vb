@@ -378,11 +378,12 @@ Public Class CPortfolioView
         InputPanel.Enabled = False
         InputPanel = Nothing
 
-        ' InputBox returns an empty string on Cancel, so Cancel and empty input both create
-        ' nothing.
-        If Name.Length > 0 Then
+        ' InputBox returns an empty string on Cancel, so Cancel, empty input and a name already
+        ' in use all create nothing.
+        If Name.Length > 0 AndAlso Not mGlobals.gPortfolios.Contains(Name) Then
             Dim P As New CPortfolio
             P.PortfolioName = Name
+            AddHandler P.OnStockListChanged, AddressOf Portfolio_OnStockListChanged
             With Me.m_cbPortfolio
                 .Items.Add(P)
                 ' Selecting the new item raises SelectedValueChanged, which refreshes the view.
@@ -406,8 +407,8 @@ Public Class CPortfolioView
         InputPanel.Enabled = False
         InputPanel = Nothing
 
-        ' Check input string length, exit sub if zero
-        If Name.Length = 0 Then Exit Sub
+        ' Exit sub if the name is empty or belongs to another portfolio
+        If Name.Length = 0 OrElse (mGlobals.gPortfolios.Contains(Name) AndAlso Not mGlobals.gPortfolios(Name) Is P) Then Exit Sub
 
         ' The key in gPortfolios follows the name, since DeletePortfolio removes by the name
         mGlobals.gPortfolios.Remove(P.ToString)

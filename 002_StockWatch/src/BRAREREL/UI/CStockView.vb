@@ -172,6 +172,7 @@ Public Class CStockView
         ' recomputed at the same time, so the chart follows the new size.
         If m_buf Is Nothing OrElse m_buf.Width <> Me.Width OrElse _
         m_buf.Height <> Me.Height Then
+            If Not m_buf Is Nothing Then m_buf.Dispose()
             m_buf = New Bitmap(Me.Width, Me.Height)
             ResizeElements()
         End If
@@ -298,7 +299,9 @@ Public Class CStockView
         ' The colour of the net change drives the outer border, the ticker gradient and the change
         ' figures.
         If m_stock.Net > 0 Then stateColor = m_riseColor Else If m_stock.Net < 0 Then stateColor = m_fallColor Else stateColor = ForeColor
-        g.DrawRectangle(New Pen(stateColor), 0, 0, Width - 1, Height - 1)
+        Using statePen As New Pen(stateColor)
+            g.DrawRectangle(statePen, 0, 0, Width - 1, Height - 1)
+        End Using
         nextY = 7
         fallForeBrush = New SolidBrush(stateColor)
         tickerStr = m_stock.Symbol.ToUpper
@@ -318,7 +321,9 @@ Public Class CStockView
         foreBrush = New SolidBrush(ForeColor)
         priceBrush = New SolidBrush(m_priceColor)
         ' This box runs from below the ticker band down to 2 px above the chart top.
-        g.DrawRectangle(New Pen(m_borderColor), 2, nextY, Me.Width - 5, m_chart.Top - nextY - 2)
+        Using borderPen As New Pen(m_borderColor)
+            g.DrawRectangle(borderPen, 2, nextY, Me.Width - 5, m_chart.Top - nextY - 2)
+        End Using
         price = m_stock.Price.ToString("n")
         stringSize = g.MeasureString(price, m_priceFont).ToSize
         g.DrawString(price, m_priceFont, priceBrush, (Width - stringSize.Width) \ 2, nextY)
@@ -396,7 +401,9 @@ Public Class CStockView
         stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
         g.DrawString(tickerStr, Me.Font, foreBrush, Width - stringSize.Width - 4, nextY)
 
-
+        priceBrush.Dispose()
+        foreBrush.Dispose()
+        fallForeBrush.Dispose()
         priceBrush = Nothing
         foreBrush = Nothing
         fallForeBrush = Nothing
@@ -414,6 +421,7 @@ Public Class CStockView
         g = Graphics.FromImage(m_buf)
         DrawStock(g)
         e.Graphics.DrawImage(m_buf, 0, 0)
+        g.Dispose()
 
     End Sub
     Protected Overrides Sub OnPaintBackground(ByVal e As PaintEventArgs)
@@ -431,9 +439,22 @@ Public Class CStockView
     Protected Overrides Sub OnClick(ByVal e As System.EventArgs)
         MyBase.OnClick(e)
     End Sub
+    ''' <summary>
+    ''' Also lets go of the stock, so its OnChange no longer reaches this control.
+    ''' </summary>
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        Controls.Remove(m_chart)
-        m_chart = Nothing
+        If disposing AndAlso Not m_chart Is Nothing Then
+            Controls.Remove(m_chart)
+            m_chart.Dispose()
+            m_chart = Nothing
+            m_stock = Nothing
+            If Not m_buf Is Nothing Then m_buf.Dispose()
+            m_tickerFont.Dispose()
+            m_priceFont.Dispose()
+            m_changeFont.Dispose()
+            m_titleBackImage.Dispose()
+        End If
+        MyBase.Dispose(disposing)
     End Sub
 #End Region
 #Region "Handlers"

@@ -25,8 +25,7 @@ Namespace BRAREREL.UI
             End Get
             Set(ByVal Value As Color)
                 m_borderColor = Value
-                ' The brush takes ForeColor when created, so a later ForeColor change shows only
-                ' after the next CreateGdiObjects call.
+                ' The pen and the brush are made again; OnForeColorChanged does the same.
                 CreateGdiObjects()
                 Invalidate()
             End Set
@@ -45,6 +44,8 @@ Namespace BRAREREL.UI
 
 #Region "Initialization"
         Private Sub CreateGdiObjects()
+            If Not m_penBorder Is Nothing Then m_penBorder.Dispose()
+            If Not m_brushFore Is Nothing Then m_brushFore.Dispose()
             m_penBorder = New Pen(m_borderColor)
             m_brushFore = New SolidBrush(ForeColor)
         End Sub
@@ -54,6 +55,7 @@ Namespace BRAREREL.UI
         Private Sub CreateMemoryBitmap(ByVal g As Graphics)
             ' The bitmap is reused until the control's size changes.
             If m_buf Is Nothing OrElse m_buf.Width <> Me.Width OrElse m_buf.Height <> Me.Height Then
+                If Not m_buf Is Nothing Then m_buf.Dispose()
                 m_buf = New System.Drawing.Bitmap(Me.Width, Me.Height)
             End If
         End Sub
@@ -84,6 +86,13 @@ Namespace BRAREREL.UI
             Dim g As Graphics = Graphics.FromImage(m_buf)
             DrawTextBox(g)
             e.Graphics.DrawImage(m_buf, 0, 0)
+            g.Dispose()
+        End Sub
+
+        Protected Overrides Sub OnForeColorChanged(ByVal e As EventArgs)
+            MyBase.OnForeColorChanged(e)
+            CreateGdiObjects()
+            Invalidate()
         End Sub
 
         Private Sub DrawTextBox(ByVal g As Graphics)

@@ -121,6 +121,14 @@ Namespace BRAREREL.UI
             Me.Invoke(New System.EventHandler(AddressOf UpdateAlerts))
         End Sub
 
+        ''' <summary>
+        ''' Unhooks DataUpdated, so gStocks neither keeps the disposed control nor invokes on it.
+        ''' </summary>
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing AndAlso Not gStocks Is Nothing Then RemoveHandler gStocks.DataUpdated, AddressOf Data_Updated
+            MyBase.Dispose(disposing)
+        End Sub
+
 #Region "Alerts"
         ''' <summary>
         ''' Rebuilds every row from gStocks, keeping each header's collapsed state by its symbol

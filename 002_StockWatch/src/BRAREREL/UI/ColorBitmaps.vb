@@ -140,9 +140,9 @@ Public Class CVerticalDoubleGradientBitmap
             stepG = CSng((g2 - g1) / (Height / 2))
             stepB = CSng((b2 - b1) / (Height / 2))
 
-            ' Each pass writes row i from the top and row Height - i - 1 from the bottom, so the
-            ' middle rows are written from both ends.
-            For i = 0 To Height \ 2 + 1
+            ' Each pass writes row i from the top and row Height - i - 1 from the bottom. The passes
+            ' stop at the middle, so no row goes past CenterColor.
+            For i = 0 To (Height - 1) \ 2
                 oColor = Color.FromArgb(CInt(r1 + i * stepR), CInt(g1 + i * stepG), CInt(b1 + i * stepB))
                 m_bitmap.SetPixel(0, i, oColor)
                 m_bitmap.SetPixel(0, Height - i - 1, oColor)
