@@ -75,6 +75,7 @@ Public Class ViewTests
     <Fact>
     Public Sub DemoNewsShowsTheItemsOfNewsXml()
         Dim f As frmMain = StartProgram()
+        f.Show()
         gStocks.DemoMode = True
         CallPrivate(f, "ViewNews", gStocks.Item("IBM"))
         Assert.Equal("News for IBM", f.Text)
@@ -82,6 +83,8 @@ Public Class ViewTests
         Dim items As Drawing.Bitmap = CType(NewsField(f, "m_itemsbuf"), Drawing.Bitmap)
         Assert.NotEqual(Drawing.Color.FromArgb(240, 240, 240).ToArgb(), items.GetPixel(items.Width - 4, 3).ToArgb())
         Dim news As CNewsView = f.Controls.OfType(Of CNewsView)().Single()
+        Assert.True(items.Height > news.Height)
+        Assert.True(news.Controls.OfType(Of VScrollBar)().Single().Enabled)
         f.Dispose()
         Assert.True(news.IsDisposed)
     End Sub

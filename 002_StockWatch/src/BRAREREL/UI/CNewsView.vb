@@ -678,11 +678,12 @@ Public Class CNewsView
         ' Calculate the location and size of the scroll bar.
         With m_sb
             ' The scroll bar sits inside the 2 px border. Only the range is updated; m_itemsbuf
-            ' keeps its old width until RefreshContent.
+            ' keeps its old width until RefreshContent. The range follows also before the first
+            ' paint, as when the view filled while hidden is first shown at its docked size.
             .Location = New Point(Me.Width - 16, 2)
             .Size = New Size(14, Me.Height - 4)
 
-            If Not m_buf Is Nothing AndAlso Not m_itemsbuf Is Nothing Then
+            If Not m_itemsbuf Is Nothing Then
                 ResetScrollBar(m_itemsbuf.Height)
             End If
         End With
