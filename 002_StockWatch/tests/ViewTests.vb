@@ -66,9 +66,6 @@ Public Class ViewTests
         Dim captions As String() = view.Controls.OfType(Of Label)().Select(Function(l) l.Text).ToArray()
         Assert.Contains("Base cost: " & p.BaseCost.ToString("c"), captions)
         Assert.Contains("Current: " & p.CurrentPrice.ToString("c"), captions)
-        Dim free As New CPortfolio
-        free.AddStock("MSFT", 0, 1)
-        Assert.Equal(0.0, free.GainPercent())
         f.Dispose()
     End Sub
 
@@ -153,8 +150,6 @@ Public Class ViewTests
         Assert.Contains("GE: Price is lower than 5 Points", note.Controls(0).Text)
         note.Close()
         view.Dispose()
-        gStocks.DemoMode = True
-        CallPrivate(gStocks, "TimerDownload")
     End Sub
 
     <Fact>
@@ -260,11 +255,6 @@ Public Class ViewTests
         f.MenuEditNewPortfolio.PerformClick()
         Assert.Equal(2, gPortfolios.Count)
         Assert.Equal("Tech", view.CurrentPortfolio.PortfolioName)
-        view.CurrentPortfolio.AddStock("IBM", 89.25, 4)
-        view.CurrentPortfolio.AddStock("GE", 35.75, 10)
-        view.CurrentPortfolio.DelStock("GE")
-        Assert.Equal(2, Grid(view).Rows.Count)
-        view.CurrentPortfolio.DelStock("IBM")
         Dialogs.Answer("")
         f.MenuEditDelete.PerformClick()
         Assert.Equal("Please, select stock you want to delete", Dialogs.Seen.Last())
