@@ -25,7 +25,7 @@ namespace CustomInstaller
         {
             if (disposing)
             {
-                if ((components != null))
+                if (components != null)
                 {
                     components.Dispose();
                 }
@@ -60,17 +60,17 @@ namespace CustomInstaller
         {
             RegistryKey regKey = Registry.LocalMachine.OpenSubKey(@"Software\Microsoft\Windows\CurrentVersion\App Paths\CEAppMgr.exe");
 
-            string appPath = regKey != null ? Microsoft.VisualBasic.CompilerServices.Conversions.ToString(regKey.GetValue("")) : null;
+            string appPath = regKey != null ? regKey.GetValue("") as string : null;
             if (regKey != null) regKey.Close();
             if (appPath != null)
             {
                 if (arg == null)
                 {
-                    Process.Start(string.Format("{0}", appPath));
+                    Process.Start(appPath);
                 }
                 else
                 {
-                    Process.Start(string.Format("{0}", appPath), string.Format("\"{0}\"", arg));
+                    Process.Start(appPath, string.Format("\"{0}\"", arg));
                 }
             }
             else
