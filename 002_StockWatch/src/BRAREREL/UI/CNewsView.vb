@@ -275,16 +275,15 @@ Public Class CNewsView
     ''' DelimiterSpace after every item including the last. Returns 0 for an empty list.
     ''' </summary>
     Private Function CaculateItemsHeights() As Integer
-        Dim dateHeight As Integer
+        Dim totalHeight As Integer
         Dim gr As Graphics
         Dim oSize As Size
-        Dim [oF] As SizeF
+        Dim oSizeF As SizeF
 
         If m_news.Count > 0 Then
             Dim At As Integer
-            Dim i As Integer
             Dim j As Integer
-            Dim iHeight As Integer
+            Dim textWidth As Integer
             Dim lastAt As Integer
             Dim oItem As CNewsItem
 
@@ -297,10 +296,10 @@ Public Class CNewsView
             Try
                 gr = CreateGraphics
 
-                ' iHeight holds a text width: the item image width (m_sb.Left - 3) minus the 4 px
-                ' padding on each side used by DrawNewsItem.
-                iHeight = m_sb.Left - 3 - 8
-                dateHeight = 0
+                ' The item image width (m_sb.Left - 3) minus the 4 px padding on each side used by
+                ' DrawNewsItem.
+                textWidth = m_sb.Left - 3 - 8
+                totalHeight = 0
                 For j = 0 To lastAt
                     'two ways to draw item, with caching the heights
                     'or draw anyway
@@ -311,20 +310,20 @@ Public Class CNewsView
                     m_dateHeight = gr.MeasureString(oItem.NewsDate, m_dateFont).Height + 8
                     At = CInt(At + m_dateHeight)
                     'Title
-                    [oF] = gr.MeasureString(oItem.Title, m_titleFont)
-                    oSize = [oF].ToSize
-                    ' Estimates wrapped height as Ceiling((textWidth + width / 3) / width) lines.
+                    oSizeF = gr.MeasureString(oItem.Title, m_titleFont)
+                    oSize = oSizeF.ToSize
+                    ' Estimates wrapped height as Ceiling((measured + textWidth / 3) / textWidth) lines.
                     ' With width 300, a 500 px or a 250 px title both give 2 lines, since a line
                     ' is added once the last one passes two thirds full.
-                    m_titleHeights(j) = CInt(System.Math.Ceiling((oSize.Width + iHeight / 3) / iHeight) * oSize.Height)
+                    m_titleHeights(j) = CInt(System.Math.Ceiling((oSize.Width + textWidth / 3) / textWidth) * oSize.Height)
                     At += m_titleHeights(j)
                     'Description
                     If oItem.Description.Length > 0 Then
                         ' Room for the gap and delimiter line drawn above the description.
                         At += 5
-                        [oF] = gr.MeasureString(oItem.Description, m_descriptionFont)
-                        oSize = [oF].ToSize
-                        m_descriptionHeights(j) = CInt(System.Math.Ceiling((oSize.Width + iHeight / 3) / iHeight) * oSize.Height)
+                        oSizeF = gr.MeasureString(oItem.Description, m_descriptionFont)
+                        oSize = oSizeF.ToSize
+                        m_descriptionHeights(j) = CInt(System.Math.Ceiling((oSize.Width + textWidth / 3) / textWidth) * oSize.Height)
                         At += m_descriptionHeights(j)
                     End If
 
@@ -332,15 +331,15 @@ Public Class CNewsView
                     ' Item height = 2 + date bar + title + (5 + description when present).
                     m_itemsHeights(j) = At
 
-                    dateHeight += At
-                    dateHeight += m_delimiterSpace
+                    totalHeight += At
+                    totalHeight += m_delimiterSpace
                 Next
             Finally
                 gr.Dispose()
                 gr = Nothing
             End Try
 
-            Return dateHeight
+            Return totalHeight
         Else
             Return 0
         End If
@@ -372,18 +371,18 @@ Public Class CNewsView
     ''' </summary>
     Private Sub DrawItems()
         Dim oItemImage As Graphics
-        Dim dateHeight As Integer
+        Dim totalHeight As Integer
 
         FreeItemsBuf()
 
-        dateHeight = CaculateItemsHeights()
-        If dateHeight > 0 Then
-            ResetScrollBar(dateHeight)
+        totalHeight = CaculateItemsHeights()
+        If totalHeight > 0 Then
+            ResetScrollBar(totalHeight)
 
             ' Same base width as the measuring width in CaculateItemsHeights, so the wrapping
             ' estimate matches what is drawn.
-            m_itemsbuf = New Bitmap(m_sb.Left - 3, dateHeight)
-            oItemImage = System.Drawing.Graphics.FromImage(CType(m_itemsbuf, System.Drawing.Image))
+            m_itemsbuf = New Bitmap(m_sb.Left - 3, totalHeight)
+            oItemImage = System.Drawing.Graphics.FromImage(m_itemsbuf)
             oItemImage.Clear(Me.BackColor)
 
             ' Members because DrawNewsItem reads them. They exist only for this pass and are
@@ -397,12 +396,12 @@ Public Class CNewsView
             m_delimiterImage = New CHorizontalGradientBitmap(m_itemsbuf.Width \ 2, m_descriptionColor, m_itemBackColor).GetBitmap
 
             Dim i As Integer
-            dateHeight = 0
+            totalHeight = 0
             For i = 0 To m_news.Count - 1
-                DrawNewsItem(i, oItemImage, dateHeight)
+                DrawNewsItem(i, oItemImage, totalHeight)
 
-                dateHeight += m_itemsHeights(i)
-                dateHeight += m_delimiterSpace
+                totalHeight += m_itemsHeights(i)
+                totalHeight += m_delimiterSpace
             Next
 
             m_titleBackImage.Dispose()
@@ -432,11 +431,7 @@ Public Class CNewsView
     Private Sub DrawNewsItem(ByVal item As Integer, ByVal g As Graphics, ByVal Y As Integer)
         Dim oItem As CNewsItem
         Dim oItemRectF As RectangleF
-        Dim oDestRect As Rectangle
-        Dim oSrcRect As Rectangle
-        Dim oDestF As Rectangle
-        Dim oSize As Size
-        Dim [oF] As SizeF
+        Dim oSizeF As SizeF
 
         oItem = CType(m_news(item + 1), CNewsItem)
 
@@ -459,8 +454,8 @@ Public Class CNewsView
             End If
 
             'draw date
-            [oF] = g.MeasureString(oItem.NewsDate, m_dateFont)
-            .Height = [oF].Height
+            oSizeF = g.MeasureString(oItem.NewsDate, m_dateFont)
+            .Height = oSizeF.Height
             .Y += 4
             g.DrawString(oItem.NewsDate, m_dateFont, m_dateBrush, oItemRectF)
             'after draw date
@@ -532,7 +527,7 @@ Public Class CNewsView
         m_delimiterImage = New CHorizontalGradientBitmap(m_itemsbuf.Width \ 2, m_descriptionColor, m_itemBackColor).GetBitmap
 
         Dim gr As Graphics
-        gr = System.Drawing.Graphics.FromImage(CType(m_itemsbuf, System.Drawing.Image))
+        gr = System.Drawing.Graphics.FromImage(m_itemsbuf)
 
         Dim itemStart As Integer
         itemStart = 0
@@ -571,7 +566,7 @@ Public Class CNewsView
 
         CreateMemoryBitmap(e.Graphics)
 
-        oBufCanvas = System.Drawing.Graphics.FromImage(CType(m_buf, System.Drawing.Image))
+        oBufCanvas = System.Drawing.Graphics.FromImage(m_buf)
         oBufCanvas.Clear(Me.BackColor)
         Using borderPen As New Pen(m_borderColor)
             oBufCanvas.DrawRectangle(borderPen, 0, 0, Me.Width - 1, Me.Height - 1)
