@@ -142,7 +142,7 @@ Namespace BRAREREL.UI
                 With m_fgAlerts
                     .Redraw = False
                     Dim row As Integer
-                    Dim row2 As Integer
+                    Dim headerRow As Integer
                     ht = New Hashtable
                     For row = 0 To .Rows.Count - 1
                         If (.Rows(row).IsNode) Then
@@ -155,42 +155,41 @@ Namespace BRAREREL.UI
                     ' only in the old rows.
                     .Rows.Count = 0
                     Dim s As String = String.Empty
-                    Dim j As String
-                    Dim un As New CUserNotifications
-                    For Each i As Stock.CStock In gStocks.Items
+                    Dim alertText As String
+                    For Each aStock As Stock.CStock In gStocks.Items
                         row = .Rows.Count
-                        row2 = row
+                        headerRow = row
                         .Rows.Add()
-                        .Item(row, 0) = i.Symbol
+                        .Item(row, 0) = aStock.Symbol
                         With .Rows(row)
                             .IsNode = True
                             .Node.Level = 1
                             .Style = m_fgAlerts.Styles("AlertHeader")
                         End With
-                        For Each i2 As Stock.CAlert In i.Alerts
+                        For Each aAlert As Stock.CAlert In aStock.Alerts
                             ' Captured before GetAlert, so an alert that GetAlert turns from not
                             ' set to set counts as newly fired.
-                            first = Not i2.AlertSet
-                            j = i2.GetAlert(i)
-                            If (i2.AlertSet) Then
+                            first = Not aAlert.AlertSet
+                            alertText = aAlert.GetAlert(aStock)
+                            If (aAlert.AlertSet) Then
                                 ' Notifies only while the control is hidden, and only for a newly
                                 ' fired alert.
                                 If ((Me.Visible = False) And first) Then
-                                    CUserNotifications.NotifyDialog(i.Symbol & ": " & DTNow, i.Symbol & ": " & j, DTNow)
+                                    CUserNotifications.NotifyDialog(aStock.Symbol & ": " & DTNow, aStock.Symbol & ": " & alertText, DTNow)
                                 End If
                                 row += 1
                                 .Rows.Add()
-                                .Item(row, 0) = j
+                                .Item(row, 0) = alertText
                                 With .Rows(row)
                                     .IsNode = True
                                     .Node.Level = 2
                                 End With
                                 ' A symbol with any set alert is always shown expanded.
-                                ht.Item(i.Symbol) = False
+                                ht.Item(aStock.Symbol) = False
                             Else
                                 row += 1
                                 .Rows.Add()
-                                .Item(row, 0) = j
+                                .Item(row, 0) = alertText
                                 With .Rows(row)
                                     .IsNode = True
                                     .Node.Level = 2
@@ -200,7 +199,7 @@ Namespace BRAREREL.UI
                         Next
                         ' A symbol seen for the first time has no entry; CBool(Nothing) is False,
                         ' so it starts expanded.
-                        .Rows(row2).Node.Collapsed = CBool(ht.Item(i.Symbol))
+                        .Rows(headerRow).Node.Collapsed = CBool(ht.Item(aStock.Symbol))
                     Next
                 End With
             Finally
