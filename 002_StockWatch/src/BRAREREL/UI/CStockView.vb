@@ -70,7 +70,7 @@ Public Class CStockView
 #Region "Constructor"
     Public Sub New()
         Dim i As Integer
-        Dim newArray(99) As Single
+        Dim newArray(BRAREREL.Stock.CStock.BufferSize - 1) As Single
 
         ForeColor = Color.White
         BackColor = Color.Black
@@ -116,7 +116,7 @@ Public Class CStockView
                 .Thickness = 1
                 .AnnoMethod = C1.Win.C1Chart.AnnotationMethodEnum.ValueLabels
                 With .GridMajor
-                    .Color = System.Drawing.Color.FromArgb(CType(40, Byte), CType(40, Byte), CType(40, Byte))
+                    .Color = System.Drawing.Color.FromArgb(40, 40, 40)
                     .Visible = True
                     .Pattern = C1.Win.C1Chart.LinePatternEnum.Solid
                 End With
@@ -131,7 +131,7 @@ Public Class CStockView
                 .Font = New Font("Arial", 8, FontStyle.Regular)
                 .Thickness = 1
                 With .GridMajor
-                    .Color = System.Drawing.Color.FromArgb(CType(40, Byte), CType(40, Byte), CType(40, Byte))
+                    .Color = System.Drawing.Color.FromArgb(40, 40, 40)
                     .Visible = True
                     .Pattern = C1.Win.C1Chart.LinePatternEnum.Solid
                 End With
@@ -145,12 +145,12 @@ Public Class CStockView
             With .ChartGroups.Group0.ChartData.SeriesList(0)
                 .LineStyle.Color = Color.Lime
                 .LineStyle.Thickness = 1
-                .Y.Length = 100
+                .Y.Length = BRAREREL.Stock.CStock.BufferSize
                 .SymbolStyle.Size = 0
-                .X.Length = 100
+                .X.Length = BRAREREL.Stock.CStock.BufferSize
                 ' X is fixed to the indices 0..99. Points and time labels are therefore placed by
                 ' index, not by time.
-                For i = 0 To 99
+                For i = 0 To BRAREREL.Stock.CStock.BufferSize - 1
                     newArray(i) = i
                 Next
                 .X.CopyDataIn(newArray)
@@ -284,7 +284,7 @@ Public Class CStockView
         Dim tickerStr As String
         Dim stateColor As Color
         Dim stringSize As Size
-        Dim fallForeBrush As SolidBrush
+        Dim stateBrush As SolidBrush
         Dim foreBrush As SolidBrush
         Dim priceBrush As SolidBrush
         Dim displayRect As Rectangle
@@ -303,7 +303,7 @@ Public Class CStockView
             g.DrawRectangle(statePen, 0, 0, Width - 1, Height - 1)
         End Using
         nextY = 7
-        fallForeBrush = New SolidBrush(stateColor)
+        stateBrush = New SolidBrush(stateColor)
         tickerStr = m_stock.Symbol.ToUpper
         stringSize = g.MeasureString(tickerStr, m_tickerFont).ToSize()
         displayRect = New Rectangle(1, 1, Width - 2, nextY + stringSize.Height + 3)
@@ -314,7 +314,7 @@ Public Class CStockView
             gradientBitmap = Nothing
         End With
 
-        g.DrawString(tickerStr, m_tickerFont, fallForeBrush, (Width - stringSize.Width) \ 2, nextY)
+        g.DrawString(tickerStr, m_tickerFont, stateBrush, (Width - stringSize.Width) \ 2, nextY)
 
         nextY += (stringSize.Height + 5)
 
@@ -338,7 +338,7 @@ Public Class CStockView
         ' A gain shows a leading "+", a loss shows "-", and exactly zero shows "0.0".
         tickerStr = m_stock.Net.ToString("+###0.00;-###0.00;0.0")
         stringSize = g.MeasureString(tickerStr, m_changeFont).ToSize
-        g.DrawString(tickerStr, m_changeFont, fallForeBrush, Width \ 2 - stringSize.Width, nextY)
+        g.DrawString(tickerStr, m_changeFont, stateBrush, Width \ 2 - stringSize.Width, nextY)
 
         tickerStr = "% Ch: "
         stringSize = g.MeasureString(tickerStr, m_changeFont).ToSize
@@ -346,7 +346,7 @@ Public Class CStockView
 
         tickerStr = m_stock.NetPercent.ToString("+###0.00;-###0.00;0.0")
         stringSize = g.MeasureString(tickerStr, m_changeFont).ToSize
-        g.DrawString(tickerStr, m_changeFont, fallForeBrush, Width - stringSize.Width - 4, nextY)
+        g.DrawString(tickerStr, m_changeFont, stateBrush, Width - stringSize.Width - 4, nextY)
 
         nextY = nextY + stringSize.Height
 
@@ -403,10 +403,10 @@ Public Class CStockView
 
         priceBrush.Dispose()
         foreBrush.Dispose()
-        fallForeBrush.Dispose()
+        stateBrush.Dispose()
         priceBrush = Nothing
         foreBrush = Nothing
-        fallForeBrush = Nothing
+        stateBrush = Nothing
 
     End Sub
 #End Region
