@@ -14,7 +14,6 @@ Public Module YahooFormats
         Dim sDT() As String
         Dim DDate As Date
         Dim Dsec(1) As Integer
-        Dim DTime(2) As Integer
         Try
             ST = Split(Replace(SDate, Chr(34), ""), "/")
             sDT = Split(Replace(STime, Chr(34), ""), ":")
@@ -180,7 +179,7 @@ Partial Public Class CStocks
             End Try
             Dim L As String
             Dim A() As String
-            Dim Str As CStock
+            Dim St As CStock
             Dim i As Integer
             Dim Aux() As String
             Aux = Split(strResult, Chr(13) & Chr(10))
@@ -194,9 +193,9 @@ Partial Public Class CStocks
                     Exit For
                 End If
                 ' The symbol comes back in quotes, which are removed to match the collection key.
-                Str = mCol(A(0).Replace("""", ""))
-                If Not Str Is Nothing Then
-                    With Str
+                St = mCol(A(0).Replace("""", ""))
+                If Not St Is Nothing Then
+                    With St
                         ' Setting Price also pushes the value into the 100-entry history.
                         .Price = StrToNumber(A(1))
                         .High = StrToNumber(A(6))
@@ -209,35 +208,35 @@ Partial Public Class CStocks
                         .Bid = StrToNumber(A(9))
                         .Ask = StrToNumber(A(10))
                         .Notify()
-                    End With 'Str
+                    End With 'St
                 End If
             Next
         Else
             'demo mode
-            Dim str As CStock, P As Single
+            Dim St As CStock, P As Single
             Dim i As Integer
-            For Each str In mCol
+            For Each St In mCol
                 Randomize()
-                With str
+                With St
                     ' Net is a random move in [-1, 1). Small positive moves below 0.2 are zeroed.
                     .Net = (Rnd() * 2) - 1
                     If .Net > 0 And .Net < 0.2 Then .Net = 0
                     ' When the price is below ten times the move, the move is forced upward. For
                     ' example, price 3 with Net -0.5 becomes +0.5.
                     If (.Price < Math.Abs(.Net * 10)) Then .Net = Math.Abs(.Net)
-                    ' Data(99) is the newest stored price. Zero means no history yet, so the move
-                    ' is applied to Price.
-                    If Str.Data(99) = 0 Then
+                    ' The last Data entry is the newest stored price. Zero means no history yet, so
+                    ' the move is applied to Price.
+                    If St.Data(CStock.BufferSize - 1) = 0 Then
                         .Price = .Price + .Net
                     Else
-                        .Price = Str.Data(99) + .Net
+                        .Price = St.Data(CStock.BufferSize - 1) + .Net
                     End If
                     .Bid = .Price - Math.Abs(.Net / 2)
                     .Ask = .Price + Math.Abs(.Net / 2)
                     'algo to get hi/low
 
                     P = .Data(0)
-                    For i = 1 To 99
+                    For i = 1 To CStock.BufferSize - 1
                         If .Data(i) > 0 Then
                             If P < .Data(i) Then
                                 P = .Data(i)
@@ -248,7 +247,7 @@ Partial Public Class CStocks
 
                     ' If no entry is positive, Low stays at positive infinity.
                     P = Single.PositiveInfinity
-                    For i = 0 To 99
+                    For i = 0 To CStock.BufferSize - 1
                         If .Data(i) > 0 Then
                             If P > .Data(i) Then
                                 P = .Data(i)
@@ -259,7 +258,7 @@ Partial Public Class CStocks
 
                     'get first valid price
                     P = .Data(0)
-                    For i = 0 To 99
+                    For i = 0 To CStock.BufferSize - 1
                         If .Data(i) > 0 Then
                             P = .Data(i)
                             Exit For
@@ -288,9 +287,9 @@ Partial Public Class CStocks
     Private Sub PrepareURL()
         Dim Aux As String
         Aux = ""
-        Dim Ds As CStock
-        For Each Ds In mCol
-            Aux &= "+" & Ds.Symbol
+        Dim St As CStock
+        For Each St In mCol
+            Aux &= "+" & St.Symbol
         Next
         m_URL = "http://finance.yahoo.com/d/quotes.csv?f=sl1d1t1c1ohgvba&e=.csv&s=" & Mid(Aux, 2)
     End Sub
