@@ -4,7 +4,6 @@ Imports C1.Win.C1Chart
 Imports StockWatch.BRAREREL
 Imports StockWatch.BRAREREL.Stock
 Imports StockWatch.BRAREREL.UI
-Imports StockWatch.BRAREREL.Downloader
 Imports StockWatch.BRAREREL.utils
 Imports System.ComponentModel
 
@@ -315,12 +314,10 @@ Public Class frmMain
     End Sub
     Private Sub AddTicker()
         Dim f As frmAddTicker
-        Dim d As Double
         Try
             f = New frmAddTicker
 
             If f.ShowDialog = DialogResult.OK Then
-                d = Double.Parse(f.txtBasePrice.Text)
                 ' Quantity is parsed as Double and then rounded by CInt, which rounds halves to
                 ' even: "2.5" gives 2 and "3.5" gives 4. A parse failure is swallowed by the empty
                 ' Catch, so nothing is added.
@@ -448,11 +445,11 @@ Public Class frmMain
         End Try
     End Sub
 
-    Private Sub m_News_OnNewsClicked(ByVal NewsItem As CNewsItem) Handles m_News.OnNewsItemClicked
+    Private Sub m_News_OnNewsItemClicked(ByVal NewsItem As CNewsItem) Handles m_News.OnNewsItemClicked
         mProcess.OpenUrl(NewsItem.Link)
     End Sub
     Private Sub tBar_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles tBar.ButtonClick
-        Dim i1 As Integer
+        Dim interval As Integer
         Dim i As CPortfolioItem
         Try
             ' The indices follow the order the buttons are added in the designer: 0 Start, 1 List,
@@ -463,20 +460,20 @@ Public Class frmMain
                         Try
                             ' The stored interval defaults to 10 and is raised to at least 1
                             ' before being offered in the prompt.
-                            i1 = Int32.Parse(CStr(m_Settings.GetValue("Interval", 10)))
-                            If i1 <= 0 Then
-                                i1 = 1
+                            interval = Int32.Parse(CStr(m_Settings.GetValue("Interval", 10)))
+                            If interval <= 0 Then
+                                interval = 1
                             End If
                             ' The soft input panel is enabled only while the prompt is open.
                             EnableInputPannel(True)
                             ' A non-numeric entry throws FormatException, including the empty
                             ' string a cancelled prompt returns. That ends this case without
                             ' starting the timer, and the Catch releases the button and the panel.
-                            i1 = Int32.Parse(InputBox("Enter update interval in seconds:", "Update interval", i1.ToString("g")))
+                            interval = Int32.Parse(InputBox("Enter update interval in seconds:", "Update interval", interval.ToString("g")))
                             EnableInputPannel(False)
                             ' Zero or a negative entry releases the button without starting the
                             ' timer.
-                            If i1 > 0 Then
+                            If interval > 0 Then
                                 ' An unregistered copy with no trial days left is forced into demo
                                 ' mode. And evaluates all three operands, so RestDays is read even
                                 ' when registered.
@@ -486,9 +483,9 @@ Public Class frmMain
                                     gStocks.DemoMode = True
                                 End If
 
-                                gStocks.StartDownloadTimer(i1)
+                                gStocks.StartDownloadTimer(interval)
                                 ' The interval is saved only after the timer has started with it.
-                                m_Settings.SetValue("Interval", i1.ToString)
+                                m_Settings.SetValue("Interval", interval.ToString)
                             Else
                                 e.Button.Pushed = False
                             End If

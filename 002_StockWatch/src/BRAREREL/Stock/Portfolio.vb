@@ -84,14 +84,14 @@ Namespace BRAREREL.Stock
         End Function
 
         Public Sub AddStock(ByVal Symbol As String, ByVal BasePrice As Double, ByVal Quantity As Integer)
-            Dim Stock As New CPortfolioItem
-            With Stock
+            Dim item As New CPortfolioItem
+            With item
                 .BasePrice = BasePrice
                 .Quantity = Quantity
                 .Stock = gStocks.Item(Symbol)
             End With
             ' A duplicate Symbol makes Add throw, and the new item is not kept.
-            Me.m_Stocks.Add(Stock, Symbol)
+            Me.m_Stocks.Add(item, Symbol)
         End Sub
 #End Region
 

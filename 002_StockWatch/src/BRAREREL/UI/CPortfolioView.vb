@@ -4,7 +4,6 @@ Imports System.Windows.Forms
 Imports System.Windows.Forms.ComboBox
 Imports StockWatch.BRAREREL.Stock
 Imports Microsoft.WindowsCE.Forms
-Imports StockWatch.BRAREREL.mGlobals
 
 Namespace BRAREREL.UI
 Public Class CPortfolioView
@@ -466,25 +465,25 @@ Public Class CPortfolioView
                     Me.fgStocks.Rows.Count = Portfolio.Stocks.Count + 1
                     With Portfolio
                         For i As Integer = 1 To .Stocks.Count
-                            Dim Stock As CPortfolioItem
-                            Stock = .Stocks.Item(i)
+                            Dim item As CPortfolioItem
+                            item = .Stocks.Item(i)
 
-                            Me.fgStocks.Item(i, 0) = Stock.Stock.Symbol
-                            Me.fgStocks.Item(i, 1) = Stock.Stock.Price.ToString("c")
+                            Me.fgStocks.Item(i, 0) = item.Stock.Symbol
+                            Me.fgStocks.Item(i, 1) = item.Stock.Price.ToString("c")
                             ' Sections are positive;negative;zero, so 1.5 gives "+1.50", -0.25
                             ' gives "-0.25" and 0 gives "0.0".
-                            Me.fgStocks.Item(i, 2) = Stock.Stock.Net.ToString("+###0.00;-###0.00;0.0")
+                            Me.fgStocks.Item(i, 2) = item.Stock.Net.ToString("+###0.00;-###0.00;0.0")
                             ' The escaped \% is a literal sign with no scaling by 100, so a
                             ' NetPercent of 2.5 gives "+2.50%".
-                            Me.fgStocks.Item(i, 3) = Stock.Stock.NetPercent.ToString("+###0.00\%;-###0.00\%;0.0\%")
+                            Me.fgStocks.Item(i, 3) = item.Stock.NetPercent.ToString("+###0.00\%;-###0.00\%;0.0\%")
 
                             ' Rows are reused between refreshes, so every branch must set a style;
                             ' a zero change resets to Normal so an old rise or fall color does not
                             ' stay.
-                            If Stock.Stock.Net > 0 Then
+                            If item.Stock.Net > 0 Then
                                 Me.fgStocks.SetCellStyle(i, 2, Me.fgStocks.Styles.Item("rise"))
                                 Me.fgStocks.SetCellStyle(i, 3, Me.fgStocks.Styles.Item("rise"))
-                            ElseIf Stock.Stock.Net < 0 Then
+                            ElseIf item.Stock.Net < 0 Then
                                 Me.fgStocks.SetCellStyle(i, 2, Me.fgStocks.Styles.Item("fall"))
                                 Me.fgStocks.SetCellStyle(i, 3, Me.fgStocks.Styles.Item("fall"))
                             Else
@@ -492,12 +491,12 @@ Public Class CPortfolioView
                                 Me.fgStocks.SetCellStyle(i, 3, Me.fgStocks.Styles.Item(CellStyleEnum.Normal))
                             End If
 
-                            Me.fgStocks.Item(i, 4) = Stock.Stock.Open.ToString("c")
-                            Me.fgStocks.Item(i, 5) = Stock.Stock.High.ToString("c")
-                            Me.fgStocks.Item(i, 6) = Stock.Stock.Low.ToString("c")
-                            Me.fgStocks.Item(i, 7) = Stock.Stock.Volume.ToString("g")
+                            Me.fgStocks.Item(i, 4) = item.Stock.Open.ToString("c")
+                            Me.fgStocks.Item(i, 5) = item.Stock.High.ToString("c")
+                            Me.fgStocks.Item(i, 6) = item.Stock.Low.ToString("c")
+                            Me.fgStocks.Item(i, 7) = item.Stock.Volume.ToString("g")
 
-                            Me.fgStocks.Item(i, 8) = Stock.Quantity.ToString("g")
+                            Me.fgStocks.Item(i, 8) = item.Quantity.ToString("g")
                         Next
                     End With
                 End If
