@@ -13,7 +13,6 @@ Public Class frmAddTicker
         Dim x As Double = 0.0
         ' A zero base price fails validation until a price is typed or fetched.
         txtBasePrice.Text = x.ToString("N")
-        x = 10
         'Add any initialization after the InitializeComponent() call
 
     End Sub
@@ -65,15 +64,15 @@ Public Class frmAddTicker
     End Sub
 
     Private Sub txtTicker_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTicker.TextChanged
-        Dim k As Boolean
+        Dim hasTicker As Boolean
         ' Search and Get need a symbol, so they stay disabled while the box is empty.
-        k = (txtTicker.Text.Length > 0)
+        hasTicker = (txtTicker.Text.Length > 0)
 
-        btnUseCurrent.Enabled = k
-        btnInfo.Enabled = k
+        btnUseCurrent.Enabled = hasTicker
+        btnInfo.Enabled = hasTicker
     End Sub
 
-    Private Sub btnLocate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInfo.Click
+    Private Sub btnInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInfo.Click
         Dim t As frmTickerInfo
         Try
             Me.InputPanel.Enabled = False

@@ -31,7 +31,7 @@ Public Class frmTickerInfo
         ' lookup is not retried.
         Static already_activated As Boolean
 
-        Dim str As String()
+        Dim records As String()
         Dim i, ub, lb As Integer
 
         Try
@@ -42,21 +42,21 @@ Public Class frmTickerInfo
 
             ' The reply holds records separated by "%%%" and fields separated by "###". Field 0 is
             ' the ticker, 1 the name, 3 the description and 4 the address.
-            str = Split(sv1.getCompanyInfo("%" & m_searchString & "%", "12345"), "%%%")
-            lb = str.GetLowerBound(0)
-            ub = str.GetUpperBound(0)
+            records = Split(sv1.getCompanyInfo("%" & m_searchString & "%", "12345"), "%%%")
+            lb = records.GetLowerBound(0)
+            ub = records.GetUpperBound(0)
 
             cbTickers.Items.Clear()
 
             For i = lb To ub
-                Dim st() As String
-                st = Split(str(i), "###")
+                Dim fields() As String
+                fields = Split(records(i), "###")
                 ' Pieces with a single field are skipped. A record with fewer than five fields, or
                 ' a repeated ticker, throws, and the catch clears every result.
-                If st.Length > 1 Then
-                    cbTickers.Items.Add(st(0))
-                    m_CompanyNames.Add(st(0), st(1))
-                    m_Descriptions.Add(st(0), st(3) & (Chr(13) + Chr(10)) & "Address: " & st(4))
+                If fields.Length > 1 Then
+                    cbTickers.Items.Add(fields(0))
+                    m_CompanyNames.Add(fields(0), fields(1))
+                    m_Descriptions.Add(fields(0), fields(3) & (Chr(13) + Chr(10)) & "Address: " & fields(4))
                 End If
             Next
             If cbTickers.Items.Count > 0 Then

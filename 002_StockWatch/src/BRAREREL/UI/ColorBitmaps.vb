@@ -88,7 +88,7 @@ Public Class CHorizontalGradientBitmap
             stepB = CSng((b2 - b1) / Width)
 
             For i = 0 To Width - 1
-                m_Bitmap.SetPixel(i, 0, Color.FromArgb(CInt(r1 + i * stepR), CInt(g1 + i * stepG), CInt(b1 + i * stepB)))
+                m_bitmap.SetPixel(i, 0, Color.FromArgb(CInt(r1 + i * stepR), CInt(g1 + i * stepG), CInt(b1 + i * stepB)))
             Next
         Catch ex As Exception
         End Try
