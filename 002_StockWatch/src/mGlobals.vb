@@ -17,9 +17,9 @@ Module mGlobals
             gStocks = New BRAREREL.Stock.CStocks()
             gPortfolios = New Collection()
 
-            Dim str As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
+            Dim folder As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
             ' The file sits in the same folder as the running assembly.
-            fs = New FileStream(str & "\stocks.stw", FileMode.Open)
+            fs = New FileStream(folder & "\stocks.stw", FileMode.Open)
 
             ' File layout is the stock block, then an Int32 portfolio count, then each portfolio
             ' in turn. This must match DisposeStocksAndPortfolios.
@@ -56,9 +56,9 @@ Module mGlobals
         Dim bw As BinaryWriter
         Dim fs As FileStream
         Try
-            Dim str As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
+            Dim folder As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
             ' FileMode.Create empties any existing file before writing.
-            fs = New FileStream(str & "\stocks.stw", FileMode.Create)
+            fs = New FileStream(folder & "\stocks.stw", FileMode.Create)
 
             gStocks.Store(fs)
 
