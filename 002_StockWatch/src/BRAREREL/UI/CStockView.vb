@@ -281,7 +281,7 @@ Public Class CStockView
     ''' </summary>
     Private Sub DrawStock(ByVal g As Graphics)
         Dim price As String
-        Dim tickerStr As String
+        Dim txt As String
         Dim stateColor As Color
         Dim stringSize As Size
         Dim stateBrush As SolidBrush
@@ -304,8 +304,8 @@ Public Class CStockView
         End Using
         nextY = 7
         stateBrush = New SolidBrush(stateColor)
-        tickerStr = m_stock.Symbol.ToUpper
-        stringSize = g.MeasureString(tickerStr, m_tickerFont).ToSize()
+        txt = m_stock.Symbol.ToUpper
+        stringSize = g.MeasureString(txt, m_tickerFont).ToSize()
         displayRect = New Rectangle(1, 1, Width - 2, nextY + stringSize.Height + 3)
         With New CVerticalDoubleGradientBitmap(displayRect.Height, stateColor, BackColor)
             gradientBitmap = .GetBitmap
@@ -314,7 +314,7 @@ Public Class CStockView
             gradientBitmap = Nothing
         End With
 
-        g.DrawString(tickerStr, m_tickerFont, stateBrush, (Width - stringSize.Width) \ 2, nextY)
+        g.DrawString(txt, m_tickerFont, stateBrush, (Width - stringSize.Width) \ 2, nextY)
 
         nextY += (stringSize.Height + 5)
 
@@ -329,77 +329,77 @@ Public Class CStockView
         g.DrawString(price, m_priceFont, priceBrush, (Width - stringSize.Width) \ 2, nextY)
 
         nextY = nextY + stringSize.Height
-        tickerStr = "Change: "
-        stringSize = g.MeasureString(tickerStr, m_changeFont).ToSize
+        txt = "Change: "
+        stringSize = g.MeasureString(txt, m_changeFont).ToSize
         ' Four columns: labels end at 1/4 of the width, values end at 1/2, the second labels end
         ' at 3/4, and the second values end 4 px from the right edge.
-        g.DrawString(tickerStr, m_changeFont, foreBrush, Width \ 4 - stringSize.Width, nextY)
+        g.DrawString(txt, m_changeFont, foreBrush, Width \ 4 - stringSize.Width, nextY)
 
         ' A gain shows a leading "+", a loss shows "-", and exactly zero shows "0.0".
-        tickerStr = m_stock.Net.ToString("+###0.00;-###0.00;0.0")
-        stringSize = g.MeasureString(tickerStr, m_changeFont).ToSize
-        g.DrawString(tickerStr, m_changeFont, stateBrush, Width \ 2 - stringSize.Width, nextY)
+        txt = m_stock.Net.ToString("+###0.00;-###0.00;0.0")
+        stringSize = g.MeasureString(txt, m_changeFont).ToSize
+        g.DrawString(txt, m_changeFont, stateBrush, Width \ 2 - stringSize.Width, nextY)
 
-        tickerStr = "% Ch: "
-        stringSize = g.MeasureString(tickerStr, m_changeFont).ToSize
-        g.DrawString(tickerStr, m_changeFont, foreBrush, 0.75 * Width - stringSize.Width, nextY)
+        txt = "% Ch: "
+        stringSize = g.MeasureString(txt, m_changeFont).ToSize
+        g.DrawString(txt, m_changeFont, foreBrush, 0.75 * Width - stringSize.Width, nextY)
 
-        tickerStr = m_stock.NetPercent.ToString("+###0.00;-###0.00;0.0")
-        stringSize = g.MeasureString(tickerStr, m_changeFont).ToSize
-        g.DrawString(tickerStr, m_changeFont, stateBrush, Width - stringSize.Width - 4, nextY)
-
-        nextY = nextY + stringSize.Height
-
-        tickerStr = "Open: "
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, Width \ 4 - stringSize.Width, nextY)
-
-        tickerStr = m_stock.Open.ToString("n")
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, Width \ 2 - stringSize.Width, nextY)
-
-        tickerStr = "Bid: "
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, 0.75 * Width - stringSize.Width, nextY)
-
-        tickerStr = m_stock.Bid.ToString("n")
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, Width - stringSize.Width - 4, nextY)
+        txt = m_stock.NetPercent.ToString("+###0.00;-###0.00;0.0")
+        stringSize = g.MeasureString(txt, m_changeFont).ToSize
+        g.DrawString(txt, m_changeFont, stateBrush, Width - stringSize.Width - 4, nextY)
 
         nextY = nextY + stringSize.Height
 
-        tickerStr = "High: "
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, Width \ 4 - stringSize.Width, nextY)
+        txt = "Open: "
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, Width \ 4 - stringSize.Width, nextY)
 
-        tickerStr = m_stock.High.ToString("n")
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, Width \ 2 - stringSize.Width, nextY)
+        txt = m_stock.Open.ToString("n")
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, Width \ 2 - stringSize.Width, nextY)
 
-        tickerStr = "Ask: "
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, 0.75 * Width - stringSize.Width, nextY)
+        txt = "Bid: "
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, 0.75 * Width - stringSize.Width, nextY)
 
-        tickerStr = m_stock.Ask.ToString("n")
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, Width - stringSize.Width - 4, nextY)
+        txt = m_stock.Bid.ToString("n")
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, Width - stringSize.Width - 4, nextY)
 
         nextY = nextY + stringSize.Height
 
-        tickerStr = "Low: "
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, Width \ 4 - stringSize.Width, nextY)
-        tickerStr = m_stock.Low.ToString("n")
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, Width \ 2 - stringSize.Width, nextY)
+        txt = "High: "
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, Width \ 4 - stringSize.Width, nextY)
 
-        tickerStr = "Volume: "
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, Width * 0.75 - stringSize.Width, nextY)
+        txt = m_stock.High.ToString("n")
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, Width \ 2 - stringSize.Width, nextY)
 
-        tickerStr = m_stock.Volume.ToString("g")
-        stringSize = g.MeasureString(tickerStr, Me.Font).ToSize
-        g.DrawString(tickerStr, Me.Font, foreBrush, Width - stringSize.Width - 4, nextY)
+        txt = "Ask: "
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, 0.75 * Width - stringSize.Width, nextY)
+
+        txt = m_stock.Ask.ToString("n")
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, Width - stringSize.Width - 4, nextY)
+
+        nextY = nextY + stringSize.Height
+
+        txt = "Low: "
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, Width \ 4 - stringSize.Width, nextY)
+        txt = m_stock.Low.ToString("n")
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, Width \ 2 - stringSize.Width, nextY)
+
+        txt = "Volume: "
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, Width * 0.75 - stringSize.Width, nextY)
+
+        txt = m_stock.Volume.ToString("g")
+        stringSize = g.MeasureString(txt, Me.Font).ToSize
+        g.DrawString(txt, Me.Font, foreBrush, Width - stringSize.Width - 4, nextY)
 
         priceBrush.Dispose()
         foreBrush.Dispose()
